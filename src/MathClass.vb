@@ -321,7 +321,7 @@ Public Class MathClass
                     k += 1
                 Loop
                 i += 1
-            Loop While i <> f
+            Loop While i <> n
 
         Catch
         End Try

@@ -49,7 +49,7 @@ Partial Public Class RevLine
                 ChartSpektrum.Series("ChartSpektrumSeries1").Points.AddXY(xs(i * ReduzFaktor), ys(i * ReduzFaktor))
             Next
 
-            filename = SpekDateien(0).Split("\")
+            filename = SpekDateien(0).Split(IO.Path.DirectorySeparatorChar)
             ToolStripStatusLabel2.Text = filename(filename.Count - 1)
         Catch ex As Exception
             TabControl2.SelectedIndex = 0

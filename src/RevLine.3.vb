@@ -20,25 +20,25 @@ Partial Public Class RevLine
     System.GC.Collect()
     Cursor = Cursors.WaitCursor
     Try
-      JD = DateJD(EingabeSpekDatum.Value, EingabeSpekZeit.Value)
-      lambda = GradRad(txtSpekLongGrad.Text, txtSpekLongMinute.Text, txtSpekLongSekunde.Text)
-      phi = GradRad(txtSpekLatGrad.Text, txtSpekLatMinute.Text, txtSpekLatSekunde.Text)
-      delta_0 = GradRad(txtSpekDekGrad.Text, txtSpekDekMinute.Text, txtSpekDekSekunde.Text)
-      alpha_0 = StundeRad(txtSpekRekStunde.Text, txtSpekRekMinute.Text, txtSpekRekSekunde.Text)
+      JD = Astro.DateJD(EingabeSpekDatum.Value, EingabeSpekZeit.Value)
+      lambda = Mat.GradRad(txtSpekLongGrad.Text, txtSpekLongMinute.Text, txtSpekLongSekunde.Text)
+      phi = Mat.GradRad(txtSpekLatGrad.Text, txtSpekLatMinute.Text, txtSpekLatSekunde.Text)
+      delta_0 = Mat.GradRad(txtSpekDekGrad.Text, txtSpekDekMinute.Text, txtSpekDekSekunde.Text)
+      alpha_0 = Mat.StundeRad(txtSpekRekStunde.Text, txtSpekRekMinute.Text, txtSpekRekSekunde.Text)
 
-      PreCorr(2000, Epoch(JD), alpha_0, delta_0, HJD_begin, CorrSpec)
+      Astro.PreCorr(2000, Astro.Epoch(JD), alpha_0, delta_0, HJD_begin, CorrSpec)
 
 
       ' The time and velocity correction is the sum of the lunar, orbital and rotation terms,
       ' rounded to 3 decimals in CorrectionSpekTime.
-      Dim Corr_Moon As Double = Lunar(JD, HJD_begin, CorrSpec)
-      Dim CorrDeviation As Double = Orbit(JD, HJD_begin, CorrSpec)
-      Dim Corr_Erde As Double = Rot(JD, phi, lambda, CorrSpec, HJD_begin)
+      Dim Corr_Moon As Double = Astro.Lunar(JD, HJD_begin, CorrSpec)
+      Dim CorrDeviation As Double = Astro.Orbit(JD, HJD_begin, CorrSpec)
+      Dim Corr_Erde As Double = Astro.Rot(JD, phi, lambda, CorrSpec, HJD_begin)
 
       CorrectionSpekTime = Math.Round(CorrDeviation + Corr_Erde + Corr_Moon, 3)
 
       txtCorrSpec.Text = CorrectionSpekTime
-      txtAusgabeHJD.Text = Math.Round(HJD(JD, HJD_begin, CorrSpec), 5)
+      txtAusgabeHJD.Text = Math.Round(Astro.HJD(JD, HJD_begin, CorrSpec), 5)
 
     Catch ex As Exception
       txtCorrSpec.Text = "Data input error!"
@@ -122,9 +122,9 @@ Partial Public Class RevLine
       Next
       Dim intervalls As Integer
       Dim lognxs(), yns(,) As Double
-      yns = MatrixErweitern(lnxs, yscc)
+      yns = Mat.MatrixErweitern(lnxs, yscc)
       Dim lognxt(), ynt(,) As Double
-      ynt = MatrixErweitern(lnxt, ytcc)
+      ynt = Mat.MatrixErweitern(lnxt, ytcc)
 
       intervalls = CInt(txtPoints.Text)
       ' The log axis is resampled much finer than the cut; with L = 100 and 10 in txtPoints, 1001
@@ -265,7 +265,7 @@ Partial Public Class RevLine
     For h As Integer = 0 To Anzahl
       Try
         Dim SpekAdresse As String = SpekDateien(h)
-        Dim spTrennzeichen As Char() = New Char(0) {"\"c}
+        Dim spTrennzeichen As Char() = New Char(0) {IO.Path.DirectorySeparatorChar}
         SpecDy = SpekAdresse.Split(spTrennzeichen)
 
         Dateiname = SpecDy(SpecDy.Count - 1)                              'Name der zu öffnenden 
@@ -320,7 +320,7 @@ Partial Public Class RevLine
 
       ' Open spectrum for further calculation  _______________________________________________________
 
-      Text2Öffnen(SpekDateien(h), xs, ys, Dezimalzeichen)
+      Datei.Text2Öffnen(SpekDateien(h), xs, ys, Dezimalzeichen)
       Berechnung()
       ' Ausgabe in txtResults
       Results(Text)

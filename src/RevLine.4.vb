@@ -215,9 +215,9 @@ Partial Public Class RevLine
 
             While file.Peek <> -1
                 txtResults.Text = str
-                ' Each line is terminated with vbCr alone, so the finished text ends with one
-                ' trailing vbCr.
-                str = str & file.ReadLine & vbCr
+                ' Each line is terminated with vbLf, the line break of the text box, so the
+                ' finished text ends with one trailing vbLf.
+                str = str & file.ReadLine & vbLf
             End While
             txtResults.Text = str
 

@@ -1,0 +1,103 @@
+Imports System.Threading
+Imports HRV_MM_1._2
+
+Public Class MessungTests
+
+    ''' <summary>
+    ''' Opens the spectra, chooses the observer Berlin, sets the velocity range and the resolution
+    ''' 0.1 km/s, and clicks Start; returns when the worker thread has ended.
+    ''' </summary>
+    Friend Shared Sub Messe(f As RevLine, Bereich As String, ParamArray Dateien() As String)
+        SpektrumTests.Oeffne(f, Dateien)
+        f.cbxSpekObserver.SelectedIndex = f.cbxSpekObserver.Items.IndexOf("Berlin")
+        f.txtVelocityRange.Text = Bereich
+        f.txtPoints.Text = "8"
+        f.labwavelenght.Text = CStr(Labor)
+        f.txtSpectralRegion.Text = "50"
+        f.CheckBox1.Checked = False
+        f.rbResolution01.Checked = True
+        Antworte()
+        Klick(f.cmdStartCC)
+        Warte(Function() Not CType(Feld(f, "Aufgabe"), Thread).IsAlive)
+    End Sub
+
+    <Fact>
+    Sub Start_misst_alle_Spektren_und_schreibt_sortierte_Ergebnisse()
+        Dim o As String = Ordner()
+        Dim f As RevLine = Fenster(BeispielDatenbank())
+        Try
+            f.ChkObject.Checked = True : f.ChkHJD.Checked = True : f.ChkHRV.Checked = True
+            f.ChkDate.Checked = False : f.ChkTime.Checked = False : f.Chkwavelength.Checked = False
+            f.ChkAdvancedParameter.Checked = False : f.ChkRange.Checked = False : f.ChkFileName.Checked = False
+            Messe(f, "20", Spektrum(o, "AlfOri2014-07-15_03-00-00.dat", -12.5), Spektrum(o, "AlfOri2014-01-15_21-30-05.dat", 30))
+
+            Assert.Empty(Meldungen)
+            ' The last spectrum: July, the Earth moving toward Orion.
+            Assert.InRange(CDbl(f.txtAusgabeCC.Text), 29.9, 30.1)
+            Assert.InRange(CDbl(f.txtCorrSpec.Text), -13.5, -12.5)
+            Assert.Equal(Math.Round(CDbl(f.txtAusgabeCC.Text) + CDbl(f.txtCorrSpec.Text), 1), CDbl(f.txtAusgabeRV.Text))
+            ' 2014-01-15 21:30:05 UT is JD 2456673.39589; the Earth is nearer the star than the Sun.
+            Assert.InRange(CDbl(f.txtAusgabeHJD.Text) - 2456673.39589, 0.002, 0.0058)
+
+            Dim Zeilen As String() = f.txtResults.Lines.Where(Function(z) z <> "").ToArray()
+            Assert.Equal(2, Zeilen.Length)
+            Assert.Equal(Zeilen.OrderBy(Function(z) z, StringComparer.CurrentCulture), Zeilen)
+            Assert.Equal({"Alf Ori", f.txtAusgabeHJD.Text, f.txtAusgabeRV.Text, ""}, Zeilen(0).Split(New String() {"; "}, StringSplitOptions.None))
+            Dim Juli As String() = Zeilen(1).Split(New String() {"; "}, StringSplitOptions.None)
+            Assert.StartsWith("24568", Juli(1))
+            Assert.InRange(CDbl(Juli(2)), -12.5 + 10.5, -12.5 + 12.5)
+        Finally
+            Schliessen(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub Zu_kleiner_Geschwindigkeitsbereich_meldet_und_beendet_die_Reihe()
+        Dim o As String = Ordner()
+        Dim f As RevLine = Fenster(BeispielDatenbank())
+        Try
+            Messe(f, "8", Spektrum(o, "AlfOri2014-01-15_21-30-05.dat", 30), Spektrum(o, "AlfOri2014-01-16_21-30-05.dat", 30))
+            Assert.Equal("increase value in 'Velocity range of the correlation' ", Assert.Single(Meldungen))
+            Assert.Equal("", f.txtResults.Text)
+        Finally
+            Schliessen(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub Stop_beendet_den_Arbeitsthread()
+        Dim o As String = Ordner()
+        Dim f As RevLine = Fenster(BeispielDatenbank())
+        Try
+            SpektrumTests.Oeffne(f, Enumerable.Range(10, 40).Select(Function(i) Spektrum(o, "AlfOri2014-01-" & i & "_21-30-05.dat", 30)).ToArray())
+            f.txtVelocityRange.Text = "20"
+            Klick(f.cmdStartCC)
+            Dim Aufgabe As Thread = CType(Feld(f, "Aufgabe"), Thread)
+            Klick(f.cmdStop)
+            Assert.True(Aufgabe.Join(10000))
+            Assert.True(f.txtResults.Lines.Count(Function(z) z <> "") < 40)
+        Finally
+            Schliessen(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub Gespiegelte_Linie_wird_um_die_gefundene_Geschwindigkeit_verschoben()
+        Dim f As RevLine = Fenster(BeispielDatenbank())
+        Try
+            Messe(f, "20", Spektrum(Ordner(), "AlfOri2014-01-15_21-30-05.dat", 30))
+            f.TabControl2.SelectedIndex = 1
+            Klick(f.Button1)
+            Dim Gespiegelt As Double() = f.ChartLine.Series("Series2").Points.Select(Function(p) p.XValue).ToArray()
+            Assert.Equal(f.xtcc, Gespiegelt)
+            Klick(f.Button2)
+            Dim Verschoben As Double() = f.ChartLine.Series("Series2").Points.Select(Function(p) p.XValue).ToArray()
+            Dim Schritt As Double = 2 * CDbl(f.txtAusgabeCC.Text) / c * Labor
+            Assert.InRange(Schritt, 1.3, 1.32)
+            Assert.Equal(Gespiegelt.Select(Function(x) x + Schritt), Verschoben)
+        Finally
+            Schliessen(f)
+        End Try
+    End Sub
+
+End Class
