@@ -15,7 +15,9 @@ Module Hilfe
     ''' <summary>Texts of the message boxes answered since the last call of Antworte.</summary>
     Public Meldungen As New List(Of String)
     Private Dateien As New Queue(Of String)
-    Private Uhr As System.Windows.Forms.Timer
+    ' One timer a thread, never stopped: Mono's X11 driver was seen to fail when one was stopped
+    ' while a dialog of the worker thread closed.
+    <ThreadStatic> Private Uhr As System.Windows.Forms.Timer
 
     ''' <summary>
     ''' From now on every message box is answered Yes or OK, and each file dialog gets the next path
@@ -24,10 +26,11 @@ Module Hilfe
     Sub Antworte(ParamArray Pfade() As String)
         Meldungen.Clear()
         Dateien = New Queue(Of String)(Pfade)
-        If Uhr IsNot Nothing Then Uhr.Dispose()
-        Uhr = New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler Uhr.Tick, AddressOf Beantworten
-        Uhr.Start()
+        If Uhr Is Nothing Then
+            Uhr = New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler Uhr.Tick, AddressOf Beantworten
+            Uhr.Start()
+        End If
     End Sub
 
     Private Sub Beantworten(sender As Object, e As EventArgs)
@@ -65,6 +68,9 @@ Module Hilfe
     Function Fenster(FileDB As String, ParamArray Pfade() As String) As RevLine
         HRV_MM_1._2.My.MySettings.Default.FileDB = FileDB
         Antworte(Pfade)
+        ' The pointer rests beside the windows: Mono's hover timer fails at times when the pointer
+        ' moves over a window while the worker thread shows a message box.
+        Cursor.Position = New Point(Screen.PrimaryScreen.Bounds.Right - 1, Screen.PrimaryScreen.Bounds.Bottom - 1)
         Dim f As RevLine = HRV_MM_1._2.My.MyProject.Forms.RevLine
         f.Show()
         Warte(Function() True)
@@ -81,8 +87,9 @@ Module Hilfe
         Loop Until Bedingung() OrElse Now > Ende
     End Sub
 
-    ''' <summary>Clicks a button of the form once its tab page is shown, as a user would.</summary>
+    ''' <summary>Focuses and clicks a button of the form (on a tab page that is shown), as a user would.</summary>
     Sub Klick(b As Button)
+        b.Focus()
         b.PerformClick()
         Warte(Function() True)
     End Sub
@@ -91,8 +98,6 @@ Module Hilfe
         Antworte()
         f.Close()
         f.Dispose()
-        Uhr.Dispose()
-        Uhr = Nothing
     End Sub
 
     Function Ordner() As String
