@@ -50,10 +50,10 @@ Public Class AstroClass
     ' \/ \/ \/ Heliocentric correction \/ \/ \/\\
 
     ''' <summary>
-    ''' Kepler orbit of the Earth-Moon barycentre around the Sun (ecliptic of date): position in AU,
-    ''' velocity in km/s.
+    ''' Kepler orbit of the Earth-Moon barycentre around the Sun (ecliptic of date): fills Ort with
+    ''' the position in AU and v with the velocity in km/s.
     ''' </summary>
-    Private Sub Erdbahn(ByVal JD As Double, ByRef Ort() As Double, ByRef v() As Double)
+    Private Sub Erdbahn(ByVal JD As Double, ByVal Ort() As Double, ByVal v() As Double)
 
         Dim T As Double = (JD - 2451545.0) / 36525
         Dim M As Double = Mat.Rad(357.52911 + 35999.05029 * T - 0.0001537 * T ^ 2)
@@ -69,8 +69,8 @@ Public Class AstroClass
         Dim r As Double = 1 - e * Cos(EA)
         Dim k As Double = 2 * PI * AE / (SiderischesJahr * 86400 * Sqrt(1 - e ^ 2))
 
-        Ort = New Double() {r * Cos(l), r * Sin(l), 0}
-        v = New Double() {-k * (Sin(l) + e * Sin(Perihel)), k * (Cos(l) + e * Cos(Perihel)), 0}
+        Ort(0) = r * Cos(l) : Ort(1) = r * Sin(l)
+        v(0) = -k * (Sin(l) + e * Sin(Perihel)) : v(1) = k * (Cos(l) + e * Cos(Perihel))
 
     End Sub
 
@@ -114,7 +114,7 @@ Public Class AstroClass
     ''' </summary>
     Function Orbit(ByVal JD As Double, ByVal alpha As Double, ByVal delta As Double) As Double
 
-        Dim Ort(), v() As Double
+        Dim Ort(2), v(2) As Double
         Erdbahn(JD, Ort, v)
         Return Projektion(v, Schiefe(JD), alpha, delta)
 
@@ -155,7 +155,7 @@ Public Class AstroClass
     ''' </summary>
     Function HJD(ByVal JD As Double, ByVal alpha As Double, ByVal delta As Double) As Double
 
-        Dim Ort(), v() As Double
+        Dim Ort(2), v(2) As Double
         Erdbahn(JD, Ort, v)
         Return JD + Lichtzeit * Projektion(Ort, Schiefe(JD), alpha, delta)
 
