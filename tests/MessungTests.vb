@@ -32,7 +32,7 @@ Public Class MessungTests
             Messe(f, "20", Spektrum(o, "AlfOri2014-07-15_03-00-00.dat", -12.5), Spektrum(o, "AlfOri2014-01-15_21-30-05.dat", 30))
 
             Assert.Empty(Meldungen)
-            ' The last spectrum: July, the Earth moving toward Orion.
+            ' The last spectrum measured is January's (+30 km/s): the Earth moves away from Orion.
             Assert.InRange(CDbl(f.txtAusgabeCC.Text), 29.9, 30.1)
             Assert.InRange(CDbl(f.txtCorrSpec.Text), -13.5, -12.5)
             Assert.Equal(Math.Round(CDbl(f.txtAusgabeCC.Text) + CDbl(f.txtCorrSpec.Text), 1), CDbl(f.txtAusgabeRV.Text))
