@@ -134,9 +134,8 @@ Partial Public Class RevLine
             DBAusgabeObjekt()
             con.Close()
             ' This restores the previous selection by index, so after an insert or delete it can
-            ' land on a different name. An index outside the list raises and shows "database not
-            ' found" although the list was filled.
-            cbxSpekObjekt.Text = ArrayName(SpekObjekt)
+            ' land on a different name. An index outside a shorter or empty list is skipped.
+            If SpekObjekt < ArrayName.Count Then cbxSpekObjekt.Text = ArrayName(SpekObjekt)
         Catch ex As Exception
             MessageBox.Show("database not found")
         End Try
@@ -556,9 +555,6 @@ Partial Public Class RevLine
 
 
         Dim x1() As Double
-        ' The parameter resolution shadows the field set here, so the steps below use the value
-        ' passed in.
-        Auflösung()
         ReDim x1(StuetzPixel)
         For i As Integer = 0 To StuetzPixel
             ' RV runs symmetrically from -RV(StuetzPixel) to +RV(StuetzPixel). Adding

@@ -322,11 +322,10 @@ Partial Public Class RevLine
 
       Datei.Text2Öffnen(SpekDateien(h), xs, ys, Dezimalzeichen)
       Berechnung()
+      ToolStripStatusLabel2.Text = Dateiname
       ' Ausgabe in txtResults
       Results(Text)
       If Text <> " " Then txtResults.AppendText(Text)
-
-      ToolStripStatusLabel2.Text = Dateiname
 
     Next
     Sort()
@@ -340,6 +339,8 @@ Partial Public Class RevLine
     ChartCC.Show()
     TabControl1.SelectedIndex = 0
     TabControl2.SelectedIndex = 3
+    ' Every spectrum of this run is correlated at the resolution chosen now.
+    Auflösung()
     ' calculation runs off the UI thread; Berechnung ends it through Aufgabe.Abort.
     Aufgabe = New System.Threading.Thread(AddressOf calculation)
     Aufgabe.Start()

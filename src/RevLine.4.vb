@@ -186,7 +186,7 @@ Partial Public Class RevLine
             fs = New FileStream(SaveFileDialog.FileName, FileMode.Create)
             Dim file As New StreamWriter(fs)
 
-            txtResults.SelectAll()
+            txtResults.Select(0, txtResults.TextLength)
             file.WriteLine(txtResults.SelectedText)
 
             file.Close()
@@ -215,9 +215,9 @@ Partial Public Class RevLine
 
             While file.Peek <> -1
                 txtResults.Text = str
-                ' Each line is terminated with vbLf, the line break of the text box, so the
-                ' finished text ends with one trailing vbLf.
-                str = str & file.ReadLine & vbLf
+                ' Each line is terminated with vbNewLine, the line break that calculation and Sort
+                ' write to txtResults, so the finished text ends with one trailing vbNewLine.
+                str = str & file.ReadLine & vbNewLine
             End While
             txtResults.Text = str
 
@@ -306,8 +306,7 @@ Partial Public Class RevLine
 #End Region
 
     Private Sub cmdStop_Click(sender As System.Object, e As System.EventArgs) Handles cmdStop.Click
-        ' Aufgabe must already hold a thread, because there is no Nothing check before Abort.
-        Aufgabe.Abort()
+        If Aufgabe IsNot Nothing Then Aufgabe.Abort()
         Me.Cursor = Cursors.Default
         TabControl2.SelectedIndex = 0
         cmdStop.BackColor = Color.Tomato

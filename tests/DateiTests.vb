@@ -51,7 +51,10 @@ Public Class DateiTests
         Dim Zeilen As String() = {"Alf Ori; 2456673.40077; 17; ", "Vega; 2456853.61983; -1; "}
         Dim f As RevLine = Fenster(BeispielDatenbank())
         Try
-            f.txtResults.Text = String.Join(vbLf, Zeilen) & vbLf
+            ' Filled as calculation and Sort fill it.
+            For Each z As String In Zeilen
+                f.txtResults.AppendText(z & vbNewLine)
+            Next
             Antworte(Datei)
             Klick(f.cmdSaveResults)
             f.txtResults.Clear()

@@ -8,6 +8,7 @@ Public Class DatenbankTests
         Dim Leer As String = Datenbank()
         Dim f As RevLine = Fenster(Leer)
         Try
+            Assert.Empty(Meldungen)
             Antworte(BeispielDatenbank())
             Klick(f.cmdOpenSpekDaten)
             Assert.Equal({"Alf Ori", "Vega"}, f.cbxSpekObjekt.Items.Cast(Of String)())
@@ -47,40 +48,42 @@ Public Class DatenbankTests
     <Fact>
     Sub Objekt_hinzufuegen_aendern_loeschen()
         Pflege(Function(f) f.cbxSpekObjekt, Function(f) {f.txtSpekRekStunde, f.txtSpekRekMinute, f.txtSpekRekSekunde, f.txtSpekDekGrad, f.txtSpekDekMinute, f.txtSpekDekSekunde},
-               Function(f) {f.cmdSpekAddObject, f.cmdSpekEditObject, f.cmdSpekDeleteObject}, "select * from Objekt where Name = 'Bet Lyr'")
+               Function(f) {f.cmdSpekAddObject, f.cmdSpekEditObject, f.cmdSpekDeleteObject}, "select * from Objekt where Name = 'Zet Lyr'")
     End Sub
 
     <Fact>
     Sub Beobachter_hinzufuegen_aendern_loeschen()
         Pflege(Function(f) f.cbxSpekObserver, Function(f) {f.txtSpekLongGrad, f.txtSpekLongMinute, f.txtSpekLongSekunde, f.txtSpekLatGrad, f.txtSpekLatMinute, f.txtSpekLatSekunde},
-               Function(f) {f.cmdSpekAddObserver, f.cmdSpekEditObserer, f.cmdSpekDeleteObserver}, "select * from Beobachtungsort where Ort = 'Bet Lyr'")
+               Function(f) {f.cmdSpekAddObserver, f.cmdSpekEditObserer, f.cmdSpekDeleteObserver}, "select * from Beobachtungsort where Ort = 'Zet Lyr'")
     End Sub
 
     ''' <summary>
-    ''' Adds the entry "Bet Lyr" with six coordinates, chooses it and edits its first one, then
-    ''' deletes it; the table and the list are checked after each step.
+    ''' Adds the entry "Zet Lyr" (the last of the list) with six coordinates, chooses it and edits
+    ''' its first one, then deletes it; the table and the list are checked after each step.
     ''' </summary>
     Private Sub Pflege(Liste As Func(Of RevLine, ComboBox), Felder As Func(Of RevLine, TextBox()), Knöpfe As Func(Of RevLine, Button()), Sql As String)
         Dim Db As String = BeispielDatenbank()
         Dim f As RevLine = Fenster(Db)
         Try
-            Liste(f).Text = "Bet Lyr"
+            Liste(f).Text = "Zet Lyr"
             For i As Integer = 0 To 5
                 Felder(f)(i).Text = CStr(i + 1)
             Next
             Klick(Knöpfe(f)(0))
-            Assert.Equal({"Bet Lyr|1|2|3|4|5|6"}, Abfrage(Db, Sql))
+            Assert.Equal({"Zet Lyr|1|2|3|4|5|6"}, Abfrage(Db, Sql))
             Assert.Contains("Ein Datensatz eingefügt", Meldungen)
 
-            Liste(f).SelectedIndex = Liste(f).Items.IndexOf("Bet Lyr")
+            Liste(f).SelectedIndex = Liste(f).Items.IndexOf("Zet Lyr")
             Felder(f)(0).Text = "19"
             Klick(Knöpfe(f)(1))
-            Assert.Equal({"Bet Lyr|19|2|3|4|5|6"}, Abfrage(Db, Sql))
+            Assert.Equal({"Zet Lyr|19|2|3|4|5|6"}, Abfrage(Db, Sql))
 
-            Liste(f).SelectedIndex = Liste(f).Items.IndexOf("Bet Lyr")
+            Liste(f).SelectedIndex = Liste(f).Items.IndexOf("Zet Lyr")
             Klick(Knöpfe(f)(2))
             Assert.Empty(Abfrage(Db, Sql))
-            Assert.DoesNotContain("Bet Lyr", Liste(f).Items.Cast(Of String)())
+            Assert.Contains("Datensatz gelöscht", Meldungen)
+            Assert.DoesNotContain("database not found", Meldungen)
+            Assert.DoesNotContain("Zet Lyr", Liste(f).Items.Cast(Of String)())
             Assert.Equal(2, Liste(f).Items.Count)
         Finally
             Schliessen(f)

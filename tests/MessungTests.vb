@@ -28,7 +28,7 @@ Public Class MessungTests
         Try
             f.ChkObject.Checked = True : f.ChkHJD.Checked = True : f.ChkHRV.Checked = True
             f.ChkDate.Checked = False : f.ChkTime.Checked = False : f.Chkwavelength.Checked = False
-            f.ChkAdvancedParameter.Checked = False : f.ChkRange.Checked = False : f.ChkFileName.Checked = False
+            f.ChkAdvancedParameter.Checked = False : f.ChkRange.Checked = False : f.ChkFileName.Checked = True
             Messe(f, "20", Spektrum(o, "AlfOri2014-07-15_03-00-00.dat", -12.5), Spektrum(o, "AlfOri2014-01-15_21-30-05.dat", 30))
 
             Assert.Empty(Meldungen)
@@ -42,9 +42,11 @@ Public Class MessungTests
             Dim Zeilen As String() = f.txtResults.Lines.Where(Function(z) z <> "").ToArray()
             Assert.Equal(2, Zeilen.Length)
             Assert.Equal(Zeilen.OrderBy(Function(z) z, StringComparer.CurrentCulture), Zeilen)
-            Assert.Equal({"Alf Ori", f.txtAusgabeHJD.Text, f.txtAusgabeRV.Text, ""}, Zeilen(0).Split(New String() {"; "}, StringSplitOptions.None))
+            ' Each line names the spectrum it was measured from.
+            Assert.Equal({"Alf Ori", f.txtAusgabeHJD.Text, f.txtAusgabeRV.Text, "AlfOri2014-01-15_21-30-05.dat"}, Zeilen(0).Split(New String() {"; "}, StringSplitOptions.None))
             Dim Juli As String() = Zeilen(1).Split(New String() {"; "}, StringSplitOptions.None)
             Assert.StartsWith("24568", Juli(1))
+            Assert.Equal("AlfOri2014-07-15_03-00-00.dat", Juli(3))
             Assert.InRange(CDbl(Juli(2)), -12.5 + 10.5, -12.5 + 12.5)
         Finally
             Schliessen(f)
@@ -76,6 +78,30 @@ Public Class MessungTests
             Klick(f.cmdStop)
             Assert.True(Aufgabe.Join(10000))
             Assert.True(f.txtResults.Lines.Count(Function(z) z <> "") < 40)
+        Finally
+            Schliessen(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub Erste_Messung_nutzt_die_beim_Start_gewaehlte_Aufloesung()
+        Dim f As RevLine = Fenster(BeispielDatenbank())
+        Try
+            f.resolution = 1
+            Messe(f, "50", Spektrum(Ordner(), "AlfOri2014-01-15_21-30-05.dat", 30.2))
+            ' On the 1 km/s grid it came out as a multiple of 0.5 (30.5).
+            Assert.InRange(CDbl(f.txtAusgabeCC.Text), 30.1, 30.3)
+        Finally
+            Schliessen(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub Stop_vor_dem_ersten_Start_laesst_das_Fenster_offen()
+        Dim f As RevLine = Fenster(BeispielDatenbank())
+        Try
+            Klick(f.cmdStop)
+            Assert.True(f.Visible)
         Finally
             Schliessen(f)
         End Try
