@@ -311,9 +311,11 @@ Public Class MathClass
             ReDim splinex(nR)
             ReDim spliney(nR)
 
+            ' Each point takes the polynomial of the interval it lies in; the last interval also
+            ' takes the points at and past its end.
             Do
 
-                Do While t < x(i + 1)
+                Do While k <= nR AndAlso (R_th(k) < x(i + 1) Or i = n - 1)
                     t = R_th(k)
                     splinex(k) = t
                     yy = xx(i) + yy_th(i) * (t - x(i)) + M_th(i) * (t - x(i)) ^ 2 + S_th(i) * (t - x(i)) ^ 3

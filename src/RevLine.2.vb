@@ -137,6 +137,7 @@ Partial Public Class RevLine
             ' land on a different name. An index outside a shorter or empty list is skipped.
             If SpekObjekt < ArrayName.Count Then cbxSpekObjekt.Text = ArrayName(SpekObjekt)
         Catch ex As Exception
+            con.Close()
             MessageBox.Show("database not found")
         End Try
     End Sub
@@ -168,6 +169,7 @@ Partial Public Class RevLine
             ' Same index restore as for objects, but errors are dropped silently.
             cbxSpekObserver.Text = ArrayOrt(SpekObserver)
         Catch ex As Exception
+            con.Close()
         End Try
     End Sub
 
@@ -570,9 +572,9 @@ Partial Public Class RevLine
             RVcc(i) = x1(0) + i * resolution
         Next
         Mat.cspline(x1, cc, RVcc, splinex, spliney)
-        ' Half of the last abscissa is subtracted to centre the axis on zero again after the shift
-        ' made at x1.
-        Dim Verschiebung As Double = splinex(points1) / 2
+        ' Half of the last abscissa of x1 is subtracted to centre the axis on zero again after the
+        ' shift made at x1.
+        Dim Verschiebung As Double = x1(StuetzPixel) / 2
         For i As Integer = 0 To points1
             splinex(i) = splinex(i) - Verschiebung
         Next

@@ -80,6 +80,7 @@ Partial Public Class RevLine
       Cursor = Cursors.Default
       TabControl2.SelectedIndex = 0
       TabControl1.SelectedIndex = 2
+      Exit Sub
     End If
 
     Try
@@ -161,9 +162,10 @@ Partial Public Class RevLine
         MessageBox.Show("increase value in 'Velocity range of the correlation' ")
         Cursor = Cursors.Default
         cmdStop.BackColor = Color.OrangeRed
-        ' Aborting the worker ends the whole batch, not only this file; the ThreadAbortException
-        ' is raised again after the Catch below.
+        ' Aborting the worker, which waits in Invoke for this method, ends the whole batch, not
+        ' only this file.
         Aufgabe.Abort()
+        Exit Sub
       End If
 
 
@@ -240,6 +242,8 @@ Partial Public Class RevLine
 
     Catch
       TabControl2.SelectedIndex = 0
+      txtAusgabeCC.Text = "Data input error!"
+      txtAusgabeRV.Text = "Data input error!"
     End Try
 
     Cursor = Cursors.Default
@@ -250,7 +254,8 @@ Partial Public Class RevLine
 
   ''' <summary>
   ''' Runs on the worker thread; for every file it reads the date and object from the name, measures
-  ''' the spectrum and appends one result line.
+  ''' the spectrum and appends one result line. What touches the controls is invoked on the UI
+  ''' thread, which owns them.
   ''' </summary>
   Private Sub calculation()
 
@@ -263,8 +268,9 @@ Partial Public Class RevLine
     ReDim SpecDy(-1)
 
     For h As Integer = 0 To Anzahl
+      Dim SpekAdresse As String = SpekDateien(h)
+      Invoke(Sub()
       Try
-        Dim SpekAdresse As String = SpekDateien(h)
         Dim spTrennzeichen As Char() = New Char(0) {IO.Path.DirectorySeparatorChar}
         SpecDy = SpekAdresse.Split(spTrennzeichen)
 
@@ -317,24 +323,29 @@ Partial Public Class RevLine
       Catch
         Exit Try
       End Try
+      End Sub)
 
       ' Open spectrum for further calculation  _______________________________________________________
 
       Datei.Text2Öffnen(SpekDateien(h), xs, ys, Dezimalzeichen)
-      Berechnung()
+      Invoke(New MethodInvoker(AddressOf Berechnung))
+      Invoke(Sub()
       ToolStripStatusLabel2.Text = Dateiname
       ' Ausgabe in txtResults
       Results(Text)
       If Text <> " " Then txtResults.AppendText(Text)
+      End Sub)
 
     Next
-    Sort()
+    Invoke(New MethodInvoker(AddressOf Sort))
   End Sub
 #End Region
 
 
 #Region "Start CC-calculation"
   Private Sub cmdStartCC_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdStartCC.Click
+    ' A batch that is still running is not started a second time.
+    If Aufgabe IsNot Nothing AndAlso Aufgabe.IsAlive Then Exit Sub
     TabControl2.SelectedIndex = 2
     ChartCC.Show()
     TabControl1.SelectedIndex = 0
@@ -406,6 +417,7 @@ Partial Public Class RevLine
       Cursor = Cursors.Default
       TabControl2.SelectedIndex = 0
       TabControl1.SelectedIndex = 1
+      Exit Sub
     End If
 
     TabControl2.SelectedIndex = 0
@@ -517,10 +529,6 @@ Partial Public Class RevLine
 
 #Region "Formload"
   Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-
-    ' The worker thread started from cmdStartCC sets controls directly; this switch lets those
-    ' calls through without an exception.
-    Control.CheckForIllegalCrossThreadCalls = False
 
     System.GC.Collect()
 

@@ -16,21 +16,21 @@ Partial Public Class RevLine
 #Region "save and load data"
 
     Private Sub Form1_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' This runs on every close. The CDbl calls below need numeric text in the number fields,
-        ' and Save is only reached if every conversion succeeds.
+        ' This runs on every close. A number field that holds no number keeps the value saved
+        ' before.
         My.Settings.FileDB = FileDB
         My.Settings.Objekt = cbxSpekObjekt.Text
         My.Settings.SpekObserver = cbxSpekObserver.Text
         My.Settings.resolution = resolution ' Settings: User
         My.Settings.resolution = resolution ' Settings: User
-        My.Settings.points = CDbl(txtPoints.Text) ' Settings: User
-        My.Settings.velocityrange = CDbl(txtVelocityRange.Text) ' Settings: User
+        If IsNumeric(txtPoints.Text) Then My.Settings.points = CDbl(txtPoints.Text) ' Settings: User
+        If IsNumeric(txtVelocityRange.Text) Then My.Settings.velocityrange = CDbl(txtVelocityRange.Text) ' Settings: User
         My.Settings.txtSpectralregion = txtSpectralRegion.Text ' Settings: User
         My.Settings.FileT = FileT ' Settings: User
         My.Settings.checkbox1 = CheckBox1.Checked ' Settings: User
-        My.Settings.lowlevel = CDbl(txtLowLevel.Text) ' Settings: User
-        My.Settings.highlevel = CDbl(txtHighLevel.Text) ' Settings: User
-        My.Settings.labwavelenght = CDbl(labwavelenght.Text)
+        If IsNumeric(txtLowLevel.Text) Then My.Settings.lowlevel = CDbl(txtLowLevel.Text) ' Settings: User
+        If IsNumeric(txtHighLevel.Text) Then My.Settings.highlevel = CDbl(txtHighLevel.Text) ' Settings: User
+        If IsNumeric(labwavelenght.Text) Then My.Settings.labwavelenght = CDbl(labwavelenght.Text)
         My.Settings.chkObject = Me.ChkObject.Checked
         My.Settings.chkDate = Me.ChkDate.Checked
         My.Settings.chkTime = Me.ChkTime.Checked
@@ -67,6 +67,7 @@ Partial Public Class RevLine
             MessageBox.Show("Speichern unter: " & SaveFileDialog.FileName)
         Else
             MessageBox.Show("Abbruch")
+            Exit Sub
         End If
 
         Try
@@ -104,6 +105,7 @@ Partial Public Class RevLine
             file.Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -116,6 +118,7 @@ Partial Public Class RevLine
             FileP = OpenFileDialog.FileName
         Else
             MessageBox.Show("Abbruch")
+            Exit Sub
         End If
 
 
@@ -166,6 +169,7 @@ Partial Public Class RevLine
             file.Close()
             fs.Close()
         Catch ex As Exception
+            If fs IsNot Nothing Then fs.Close()
         End Try
     End Sub
 
@@ -179,6 +183,7 @@ Partial Public Class RevLine
             MessageBox.Show("Speichern unter: " & SaveFileDialog.FileName)
         Else
             MessageBox.Show("Abbruch")
+            Exit Sub
         End If
 
         Try
@@ -191,6 +196,7 @@ Partial Public Class RevLine
 
             file.Close()
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -204,6 +210,7 @@ Partial Public Class RevLine
             FileR = OpenFileDialog.FileName
         Else
             MessageBox.Show("Abbruch")
+            Exit Sub
         End If
 
         Dim str As String = ""
@@ -363,7 +370,7 @@ Partial Public Class RevLine
     Private Sub cmdSaveCorrLines_Click(sender As System.Object, e As System.EventArgs) Handles cmdSaveCorrLines.Click
         Dim breite As Double
         breite = TabControl2.Width
-        ChartSpektrum.Width = breite - 20
+        ChartLine.Width = breite - 20
         SaveChart(ChartLine)
     End Sub
 
@@ -376,9 +383,9 @@ Partial Public Class RevLine
 
             Dim lalines() As String = New String(Anzahl) {}
             ' When the text ends with a line break, Lines has a trailing empty entry, and
-            ' subtracting one leaves that entry out. Each sorted line is appended with vbNewLine,
-            ' so after a sort the text always ends that way.
-            obertxt = txtResults.Lines.GetUpperBound(0) - 1
+            ' subtracting one leaves that entry out; a last line without a break is kept. Each
+            ' sorted line is appended with vbNewLine, so after a sort the text always ends that way.
+            obertxt = txtResults.Lines.GetUpperBound(0) - If(txtResults.Text.EndsWith(vbLf), 1, 0)
             Dim lines() As String = New String(obertxt) {}
             For i As Integer = 0 To obertxt
                 lines(i) = txtResults.Lines(i)
@@ -414,7 +421,7 @@ Partial Public Class RevLine
 #Region "Sort lines"
 
             Dim lalines() As String = New String(Anzahl) {}
-            obertxt = txtResults.Lines.GetUpperBound(0) - 1
+            obertxt = txtResults.Lines.GetUpperBound(0) - If(txtResults.Text.EndsWith(vbLf), 1, 0)
             Dim lines() As String = New String(obertxt) {}
             For i As Integer = 0 To obertxt
                 lines(i) = txtResults.Lines(i)
@@ -446,7 +453,7 @@ Partial Public Class RevLine
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
         Dim breite As Double
         breite = TabControl2.Width
-        ChartSpektrum.Width = breite - 20
+        ChartCC.Width = breite - 20
         SaveChart(ChartCC)
     End Sub
 End Class

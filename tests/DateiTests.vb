@@ -3,6 +3,9 @@ Imports HRV_MM_1._2
 
 Public Class DateiTests
 
+    ''' <summary>A file that can't be made, not even by root.</summary>
+    Private Const NichtBeschreibbar As String = "/proc/hrvmm"
+
     Private Shared Function Werte(f As RevLine) As Object()
         Return {f.cbxSpekObjekt.Text, f.cbxSpekObserver.Text, f.txtSpectralRegion.Text, f.CheckBox1.Checked, f.txtHighLevel.Text, f.txtLowLevel.Text,
                 f.txtVelocityRange.Text, f.txtPoints.Text, f.rbResolution1.Checked, f.rbResolution01.Checked, f.rbResolution001.Checked, f.rbResolution0001.Checked,
@@ -40,6 +43,17 @@ Public Class DateiTests
             Assert.Equal(Gespeichert, Werte(f))
             Assert.Equal((4007 - 7) & " - " & (4007 + 7), f.ToolStripStatusLabel6.Text)
             Assert.Equal(CStr(0.007), f.ToolStripStatusLabel8.Text)
+
+            ' Cancel leaves the fields as they are; a file that can't be written is reported.
+            Setze(f, "Alf Ori", "Sonneberg", 50, False, f.rbResolution1)
+            Dim Geaendert As Object() = Werte(f)
+            Antworte()
+            Klick(f.cmdOpenProject)
+            Assert.Equal(Geaendert, Werte(f))
+            Assert.Equal("Abbruch", Assert.Single(Meldungen))
+            Antworte(NichtBeschreibbar & ".mmp")
+            Klick(f.cmdSaveProject)
+            Assert.Equal(Assert.ThrowsAny(Of Exception)(Function() New FileStream(NichtBeschreibbar & ".mmp", FileMode.Create)).Message, Meldungen.Last())
         Finally
             Schliessen(f)
         End Try
@@ -62,6 +76,15 @@ Public Class DateiTests
             Klick(f.cmdOpenResults)
             Assert.Equal(3, f.TabControl2.SelectedIndex)
             Assert.Equal(Zeilen, f.txtResults.Lines.Where(Function(z) z <> ""))
+
+            ' Cancel keeps the results shown; a file that can't be written is reported.
+            f.txtResults.Text = "Vega; 2456853.61983; -2; "
+            Antworte()
+            Klick(f.cmdOpenResults)
+            Assert.Equal("Vega; 2456853.61983; -2; ", f.txtResults.Text)
+            Antworte(NichtBeschreibbar & ".txt")
+            Klick(f.cmdSaveResults)
+            Assert.Equal(Assert.ThrowsAny(Of Exception)(Function() New FileStream(NichtBeschreibbar & ".txt", FileMode.Create)).Message, Meldungen.Last())
         Finally
             Schliessen(f)
         End Try

@@ -19,6 +19,21 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
+    Sub Datenbank_ohne_Objekttabelle_listet_trotzdem_die_Beobachter()
+        Dim f As RevLine = Fenster(BeispielDatenbank())
+        Try
+            Antworte(Datenbank("drop table Objekt", "insert into Beobachtungsort values ('Wendelstein', 12, 0, 45, 47, 42, 12)"))
+            Klick(f.cmdOpenSpekDaten)
+            Assert.Equal("database not found", Assert.Single(Meldungen))
+            Assert.Equal({"Wendelstein"}, f.cbxSpekObserver.Items.Cast(Of String)())
+            f.cbxSpekObserver.SelectedIndex = 0
+            Assert.Equal("47", f.txtSpekLatGrad.Text)
+        Finally
+            Schliessen(f)
+        End Try
+    End Sub
+
+    <Fact>
     Sub Fehlende_Datenbank_meldet_database_not_found_und_wird_nicht_angelegt()
         Dim Datei As String = Path.Combine(Ordner(), "fehlt.mdb")
         Dim f As RevLine = Fenster(Datei)

@@ -29,9 +29,14 @@ Public Class MessungTests
             f.ChkObject.Checked = True : f.ChkHJD.Checked = True : f.ChkHRV.Checked = True
             f.ChkDate.Checked = False : f.ChkTime.Checked = False : f.Chkwavelength.Checked = False
             f.ChkAdvancedParameter.Checked = False : f.ChkRange.Checked = False : f.ChkFileName.Checked = True
+            ' The results are written by the thread that owns the window, not by the worker.
+            Dim Schreiber As New List(Of Integer)
+            AddHandler f.txtResults.TextChanged, Sub() Schreiber.Add(Thread.CurrentThread.ManagedThreadId)
             Messe(f, "20", Spektrum(o, "AlfOri2014-07-15_03-00-00.dat", -12.5), Spektrum(o, "AlfOri2014-01-15_21-30-05.dat", 30))
 
             Assert.Empty(Meldungen)
+            Assert.NotEmpty(Schreiber)
+            Assert.All(Schreiber, Sub(Id) Assert.Equal(Thread.CurrentThread.ManagedThreadId, Id))
             ' The last spectrum measured is January's (+30 km/s): the Earth moves away from Orion.
             Assert.InRange(CDbl(f.txtAusgabeCC.Text), 29.9, 30.1)
             Assert.InRange(CDbl(f.txtCorrSpec.Text), -13.5, -12.5)
@@ -64,6 +69,43 @@ Public Class MessungTests
         Finally
             Schliessen(f)
         End Try
+    End Sub
+
+    <Fact>
+    Sub Fehler_in_der_Korrelation_schreibt_keinen_alten_Wert()
+        Dim f As RevLine = Fenster(BeispielDatenbank())
+        Try
+            f.ChkHRV.Checked = True
+            f.txtAusgabeRV.Text = "17"
+            Messe(f, "zwanzig", Spektrum(Ordner(), "AlfOri2014-01-15_21-30-05.dat", 30))
+            Dim Zeile As String = f.txtResults.Lines.Single(Function(z) z <> "")
+            Assert.Contains("Data input error!", Zeile)
+            Assert.DoesNotContain("17", Zeile.Split(New String() {"; "}, StringSplitOptions.None))
+        Finally
+            Schliessen(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub Sortieren_behaelt_die_letzte_Zeile_ohne_Zeilenumbruch()
+        Dim f As RevLine = Fenster(BeispielDatenbank())
+        Try
+            f.txtResults.Text = "Vega; 2" & vbNewLine & "Alf Ori; 1"
+            Klick(f.cmdStartCC)
+            Warte(Function() Not CType(Feld(f, "Aufgabe"), Thread).IsAlive)
+            Assert.Equal({"Alf Ori; 1", "Vega; 2"}, f.txtResults.Lines.Where(Function(z) z <> ""))
+        Finally
+            Schliessen(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub Spline_rechnet_jeden_Punkt_im_eigenen_Intervall()
+        ' The natural spline through (0,0), (1,1), (2,0), (3,1); element 0 is not a support point.
+        Dim x(), y() As Double
+        Call New MathClass().cspline({0, 0, 1, 2, 3}, {0, 0, 1, 0, 1}, {0.5, 1.5, 2.5, 3}, x, y)
+        Assert.Equal({0.5, 1.5, 2.5, 3}, x)
+        Assert.Equal({0.75, 0.5, 0.25, 1}, y.Select(Function(v) Math.Round(v, 12)))
     End Sub
 
     <Fact>

@@ -36,12 +36,15 @@ Public Class StartTests
         f.labwavelenght.Text = CStr(5875.5)
         f.ChkDate.Checked = True
         f.cbxSpekObjekt.SelectedIndex = 1
+        ' An empty number field keeps the value saved before.
+        HRV_MM_1._2.My.MySettings.Default.highlevel = 0.75
+        f.txtHighLevel.Text = ""
         Schliessen(f)
 
         Dim s As HRV_MM_1._2.My.MySettings = HRV_MM_1._2.My.MySettings.Default
-        s.points = 0 : s.velocityrange = 0 : s.labwavelenght = 0 : s.chkDate = False : s.Objekt = ""
+        s.points = 0 : s.velocityrange = 0 : s.labwavelenght = 0 : s.chkDate = False : s.Objekt = "" : s.highlevel = 0
         s.Reload()
-        Assert.Equal({9.0, 17.0, 5875.5}, {s.points, s.velocityrange, s.labwavelenght})
+        Assert.Equal({9.0, 17.0, 5875.5, 0.75}, {s.points, s.velocityrange, s.labwavelenght, s.highlevel})
         Assert.True(s.chkDate)
         Assert.Equal("Vega", s.Objekt)
     End Sub

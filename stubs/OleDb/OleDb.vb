@@ -1,7 +1,8 @@
 ' Stand-in for System.Data.OleDb: Mono's OleDbConnection throws NotImplementedException and the
 ' Jet engine (*.mdb) exists only on Windows. Only the members the form calls; the work is handed
 ' on to SQLite through Mono.Data.Sqlite. The database file named by "Data Source" in the
-' connection string must exist, as for Jet; "?" placeholders bind by position, as in OLE DB.
+' connection string must exist, as for Jet; "?" placeholders bind by position, and opening a
+' connection that is still open throws, as in OLE DB.
 Imports System.IO
 Imports Mono.Data.Sqlite
 
@@ -12,6 +13,7 @@ Namespace Global.System.Data.OleDb
         Friend Verbindung As SqliteConnection
 
         Public Sub Open()
+            If Verbindung IsNot Nothing Then Throw New InvalidOperationException("The connection was not closed. The connection's current state is open.")
             Dim Datei As String = ""
             For Each Teil As String In ConnectionString.Split(";"c)
                 Dim Paar() As String = Teil.Split("="c)
