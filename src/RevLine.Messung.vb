@@ -13,8 +13,8 @@ Partial Public Class RevLine
 
 #Region "RV-measurements from four spectrums"
   Public Sub Berechnung()
-    Dim HJD_begin, JD, CorrectionSpekTime As Double
-    Dim alpha_0, delta_0, lambda, phi, CorrSpec As Double
+    Dim alpha, JD, CorrectionSpekTime As Double
+    Dim alpha_0, delta_0, lambda, phi, delta As Double
 
     Dim m(2, 2) As Double
     System.GC.Collect()
@@ -26,19 +26,19 @@ Partial Public Class RevLine
       delta_0 = Mat.GradRad(txtSpekDekGrad.Text, txtSpekDekMinute.Text, txtSpekDekSekunde.Text)
       alpha_0 = Mat.StundeRad(txtSpekRekStunde.Text, txtSpekRekMinute.Text, txtSpekRekSekunde.Text)
 
-      Astro.PreCorr(2000, Astro.Epoch(JD), alpha_0, delta_0, HJD_begin, CorrSpec)
+      Astro.PreCorr(2000, Astro.Epoch(JD), alpha_0, delta_0, alpha, delta)
 
 
       ' The time and velocity correction is the sum of the lunar, orbital and rotation terms,
       ' rounded to 3 decimals in CorrectionSpekTime.
-      Dim Corr_Moon As Double = Astro.Lunar(JD, HJD_begin, CorrSpec)
-      Dim CorrDeviation As Double = Astro.Orbit(JD, HJD_begin, CorrSpec)
-      Dim Corr_Erde As Double = Astro.Rot(JD, phi, lambda, CorrSpec, HJD_begin)
+      Dim Corr_Moon As Double = Astro.Lunar(JD, alpha, delta)
+      Dim CorrDeviation As Double = Astro.Orbit(JD, alpha, delta)
+      Dim Corr_Erde As Double = Astro.Rot(JD, phi, lambda, delta, alpha)
 
       CorrectionSpekTime = Math.Round(CorrDeviation + Corr_Erde + Corr_Moon, 3)
 
       txtCorrSpec.Text = CorrectionSpekTime
-      txtAusgabeHJD.Text = Math.Round(Astro.HJD(JD, HJD_begin, CorrSpec), 5)
+      txtAusgabeHJD.Text = Math.Round(Astro.HJD(JD, alpha, delta), 5)
 
     Catch ex As Exception
       txtCorrSpec.Text = "Data input error!"
@@ -259,7 +259,7 @@ Partial Public Class RevLine
   ''' </summary>
   Private Sub calculation()
 
-    Dim n, d, g As Integer
+    Dim PositionJ, PositionA, Position As Integer
     Anzahl = SpekDateien.GetUpperBound(0)
     ReDim Preserve Ergebnis(Anzahl)
     Dim SpecDy() As String
@@ -277,32 +277,32 @@ Partial Public Class RevLine
         Dateiname = SpecDy(SpecDy.Count - 1)                              'Name der zu öffnenden 
         'Spektrumdatei
 
-        n = Dateiname.IndexOf("1")
-        d = Dateiname.IndexOf("2")
+        PositionJ = Dateiname.IndexOf("1")
+        PositionA = Dateiname.IndexOf("2")
 
-        ' g is the first position of a '1' or '2', taken as the start of the year; n and d are
-        ' equal only when both are -1.
-        If n = -1 Then
-          g = d                                                        ' keine '1' im Dateinamen 
-        ElseIf d = -1 Then
-          g = n                                                         ' keine '2' im Dateinamen 
-        ElseIf n < d Then
-          g = n
-        ElseIf n > d Then
-          g = d
+        ' Position is the first position of a '1' or '2', taken as the start of the year; PositionJ
+        ' and PositionA are equal only when both are -1.
+        If PositionJ = -1 Then
+          Position = PositionA                                         ' keine '1' im Dateinamen 
+        ElseIf PositionA = -1 Then
+          Position = PositionJ                                          ' keine '2' im Dateinamen 
+        ElseIf PositionJ < PositionA Then
+          Position = PositionJ
+        ElseIf PositionJ > PositionA Then
+          Position = PositionA
         Else
-          g = -1
+          Position = -1
         End If
 
-        If g > -1 Then
-          ' Expects "YYYY?ELLEDEX?DD?hh?mm?ss" from g on, one separator character between the
+        If Position > -1 Then
+          ' Expects "YYYY?MM?DD?hh?mm?ss" from Position on, one separator character between the
           ' fields.
-          Jahr = Dateiname.Substring(g, 4)
-          Monat = Dateiname.Substring(g + 5, 2)
-          Tage = Dateiname.Substring(g + 8, 2)
-          Stunde = Dateiname.Substring(g + 11, 2)
-          Minute = Dateiname.Substring(g + 14, 2)
-          Sekunde = Dateiname.Substring(g + 17, 2)
+          Jahr = Dateiname.Substring(Position, 4)
+          Monat = Dateiname.Substring(Position + 5, 2)
+          Tage = Dateiname.Substring(Position + 8, 2)
+          Stunde = Dateiname.Substring(Position + 11, 2)
+          Minute = Dateiname.Substring(Position + 14, 2)
+          Sekunde = Dateiname.Substring(Position + 17, 2)
           EingabeSpekDatum.Value = CDate(Jahr & "/" & Monat & "/" & Tage)
           EingabeSpekZeit.Value = CDate(Jahr & "/" & Monat & "/" & Tage & "," & Stunde & ":" & Minute & ":" & Sekunde)
         Else
@@ -310,7 +310,7 @@ Partial Public Class RevLine
 
         ' Spektrumname suchen in DB
         Dim SName1 As String = Dateiname.Substring(0, 3) + " " + Dateiname.Substring(3, 3)  ' für Namen mit Leerzeichen in DB
-        Dim SName2 As String = Dateiname.Substring(0, g)  ' für Namen ohne Leerzeichen in DB
+        Dim SName2 As String = Dateiname.Substring(0, Position)  ' für Namen ohne Leerzeichen in DB
 
         ' The loop does not stop on a match, so the last matching entry wins.
         For z As Integer = 0 To ArrayName.Count - 1
@@ -391,7 +391,7 @@ Partial Public Class RevLine
 
 #Region "Activate range of spectrum"
 
-  Private Sub cmdAktivate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdActivate.Click
+  Private Sub cmdActivate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdActivate.Click
 
     Bereich()
     ToolStripStatusLabel6.Text = minX & " - " & maxX

@@ -58,7 +58,7 @@ Partial Public Class RevLine
         Dim DateiName As String
         Dim PositionJ As Integer
         Dim PositionA As Integer
-        Dim Postion As Integer
+        Dim Position As Integer
 
         ' If the first block failed, filename is empty and this block ends at once in the empty
         ' Catch.
@@ -72,31 +72,31 @@ Partial Public Class RevLine
             PositionJ = DateiName.IndexOf("1")
             PositionA = DateiName.IndexOf("2")
             If PositionJ = -1 Then
-                Postion = PositionA
+                Position = PositionA
             Else
                 If PositionA = -1 Then
-                    Postion = PositionJ
+                    Position = PositionJ
                 Else
                     If PositionJ < PositionA Then
-                        Postion = PositionJ
+                        Position = PositionJ
                     ElseIf PositionJ > PositionA Then
-                        Postion = PositionA
+                        Position = PositionA
                     Else
-                        Postion = -1
+                        Position = -1
                     End If
                 End If
             End If
 
-            ' Postion > 0 also requires at least one character of object name before the date.
-            If DateiName.Length > Postion + 19 And Postion > 0 Then
+            ' Position > 0 also requires at least one character of object name before the date.
+            If DateiName.Length > Position + 19 And Position > 0 Then
 
-                If IsNumeric(DateiName.Substring(Postion, 4)) And IsNumeric(DateiName.Substring(Postion + 5, 2)) And IsNumeric(DateiName.Substring(Postion + 8, 2)) And IsNumeric(DateiName.Substring(Postion + 11, 2)) And IsNumeric(DateiName.Substring(Postion + 14, 2)) And IsNumeric(DateiName.Substring(Postion + 17, 2)) Then
-                    Jahr = DateiName.Substring(Postion, 4)
-                    Monat = DateiName.Substring(Postion + 5, 2)
-                    Tage = DateiName.Substring(Postion + 8, 2)
-                    Stunde = DateiName.Substring(Postion + 11, 2)
-                    Minute = DateiName.Substring(Postion + 14, 2)
-                    Sekunde = DateiName.Substring(Postion + 17, 2)
+                If IsNumeric(DateiName.Substring(Position, 4)) And IsNumeric(DateiName.Substring(Position + 5, 2)) And IsNumeric(DateiName.Substring(Position + 8, 2)) And IsNumeric(DateiName.Substring(Position + 11, 2)) And IsNumeric(DateiName.Substring(Position + 14, 2)) And IsNumeric(DateiName.Substring(Position + 17, 2)) Then
+                    Jahr = DateiName.Substring(Position, 4)
+                    Monat = DateiName.Substring(Position + 5, 2)
+                    Tage = DateiName.Substring(Position + 8, 2)
+                    Stunde = DateiName.Substring(Position + 11, 2)
+                    Minute = DateiName.Substring(Position + 14, 2)
+                    Sekunde = DateiName.Substring(Position + 17, 2)
                     EingabeSpekDatum.Value = CDate(Jahr & "/" & Monat & "/" & Tage)
                     EingabeSpekZeit.Value = CDate(Jahr & "/" & Monat & "/" & Tage & "," & Stunde & ":" & Minute & ":" & Sekunde)
                 End If
@@ -107,7 +107,7 @@ Partial Public Class RevLine
             ' list overwrites an earlier one. If neither "1" nor "2" was found, Substring(0, -1)
             ' throws and the empty Catch skips the match.
             Dim str As String = DateiName.Substring(0, 3) & " " & DateiName.Substring(3, 3)
-            Dim str2 As String = DateiName.Substring(0, Postion)
+            Dim str2 As String = DateiName.Substring(0, Position)
             For i As Integer = 0 To ArrayName.Count - 1
                 If str = ArrayName(i) Then
                     cbxSpekObjekt.Text = str
@@ -374,7 +374,7 @@ Partial Public Class RevLine
 
 #Region " Observer editieren "
 
-    Private Sub DBcmdEditObserer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSpekEditObserer.Click
+    Private Sub DBcmdEditObserver_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSpekEditObserer.Click
         Try
             con.Open()
             cmd1.CommandText = "update Beobachtungsort set " & _
