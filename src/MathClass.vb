@@ -101,7 +101,6 @@ Public Class MathClass
         For i = 0 To maxx - 1
             x2(i) = (x(i) - Mittelwert(x)) ^ 2
         Next
-        x2 = x2
 
         ' Divides by n-1 (sample deviation); a single value divides by zero.
         Return Sqrt(1 / (maxx - 1) * Summe(x2))

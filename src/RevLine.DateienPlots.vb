@@ -22,7 +22,6 @@ Partial Public Class RevLine
         My.Settings.Objekt = cbxSpekObjekt.Text
         My.Settings.SpekObserver = cbxSpekObserver.Text
         My.Settings.resolution = resolution ' Settings: User
-        My.Settings.resolution = resolution ' Settings: User
         If IsNumeric(txtPoints.Text) Then My.Settings.points = CDbl(txtPoints.Text) ' Settings: User
         If IsNumeric(txtVelocityRange.Text) Then My.Settings.velocityrange = CDbl(txtVelocityRange.Text) ' Settings: User
         My.Settings.txtSpectralregion = txtSpectralRegion.Text ' Settings: User
@@ -262,7 +261,6 @@ Partial Public Class RevLine
                 ' converted to Integer when used as an index.
                 If CheckBox1.Checked = True Then
                     Me.ChartLine.Series("Series3").Points.AddXY(xs(k + minXIndex), ysadv(k))
-                Else
                 End If
             Next
         Catch ex As Exception
@@ -300,7 +298,6 @@ Partial Public Class RevLine
             For k As Integer = 0 To L - 1
                 If CheckBox1.Checked = True Then
                     Me.ChartLine.Series("Series3").Points.AddXY(xs(k + minXIndex), ysadv(k))
-                Else
                 End If
             Next
         Catch ex As Exception
@@ -327,14 +324,13 @@ Partial Public Class RevLine
     ''' </summary>
     Public Sub SaveChart(ByVal Chartname)
         Dim SaveFileDialog As New SaveFileDialog
-        Dim strFileName As String = ""
-        Dim strFileName1 As String = "0"
+        Dim strFileName As String = "0"
         Try
             SaveFileDialog.InitialDirectory = "C:\Eigene Dateien"
             SaveFileDialog.Filter = "*.jpeg|*.jpeg|*.gif|*.gif|*.tiff|*.tiff|*.bmp|*.bmp"
             SaveFileDialog.Title = "Datei zum Öffnen auswählen"
             If SaveFileDialog.ShowDialog() = DialogResult.OK Then
-                strFileName1 = SaveFileDialog.FileName
+                strFileName = SaveFileDialog.FileName
             Else
                 MessageBox.Show("Abbruch")
                 Exit Sub
@@ -345,13 +341,13 @@ Partial Public Class RevLine
             ' Reordering the filter requires reordering these cases.
             Select Case SaveFileDialog.FilterIndex
                 Case 1
-                    Chartname.SaveImage(strFileName1, System.Drawing.Imaging.ImageFormat.Jpeg)
+                    Chartname.SaveImage(strFileName, System.Drawing.Imaging.ImageFormat.Jpeg)
                 Case 2
-                    Chartname.SaveImage(strFileName1, System.Drawing.Imaging.ImageFormat.Gif)
+                    Chartname.SaveImage(strFileName, System.Drawing.Imaging.ImageFormat.Gif)
                 Case 3
-                    Chartname.SaveImage(strFileName1, System.Drawing.Imaging.ImageFormat.Tiff)
+                    Chartname.SaveImage(strFileName, System.Drawing.Imaging.ImageFormat.Tiff)
                 Case 4
-                    Chartname.SaveImage(strFileName1, System.Drawing.Imaging.ImageFormat.Bmp)
+                    Chartname.SaveImage(strFileName, System.Drawing.Imaging.ImageFormat.Bmp)
             End Select
 
         Catch ex As Exception
@@ -359,18 +355,14 @@ Partial Public Class RevLine
         End Try
     End Sub
     Private Sub cmdSaveSpectrum_Click(sender As System.Object, e As System.EventArgs) Handles cmdSaveSpectrum.Click
-        Dim breite As Double
-        breite = TabControl2.Width
         ' The image is taken after ChartSpektrum is widened to the tab width minus 20 pixels.
-        ChartSpektrum.Width = breite - 20
+        ChartSpektrum.Width = TabControl2.Width - 20
         SaveChart(ChartSpektrum)
     End Sub
 
 
     Private Sub cmdSaveCorrLines_Click(sender As System.Object, e As System.EventArgs) Handles cmdSaveCorrLines.Click
-        Dim breite As Double
-        breite = TabControl2.Width
-        ChartLine.Width = breite - 20
+        ChartLine.Width = TabControl2.Width - 20
         SaveChart(ChartLine)
     End Sub
 
@@ -381,7 +373,6 @@ Partial Public Class RevLine
 
 #Region "Sort lines"
 
-            Dim lalines() As String = New String(Anzahl) {}
             ' When the text ends with a line break, Lines has a trailing empty entry, and
             ' subtracting one leaves that entry out; a last line without a break is kept. Each
             ' sorted line is appended with vbNewLine, so after a sort the text always ends that way.
@@ -393,16 +384,13 @@ Partial Public Class RevLine
             txtResults.Clear()
 
 
-            lalines = lines.Clone
-
-
             ' This is the default string order, compared as text in the current culture. "10.5"
             ' sorts before "9.2" because the first characters are compared first.
-            Array.Sort(lalines)
+            Array.Sort(lines)
 
 
             For j As Integer = 0 To obertxt
-                txtResults.AppendText(lalines(j) & vbNewLine)
+                txtResults.AppendText(lines(j) & vbNewLine)
             Next j
 
 #End Region
@@ -420,7 +408,6 @@ Partial Public Class RevLine
 
 #Region "Sort lines"
 
-            Dim lalines() As String = New String(Anzahl) {}
             obertxt = txtResults.Lines.GetUpperBound(0) - If(txtResults.Text.EndsWith(vbLf), 1, 0)
             Dim lines() As String = New String(obertxt) {}
             For i As Integer = 0 To obertxt
@@ -429,14 +416,11 @@ Partial Public Class RevLine
             txtResults.Clear()
 
 
-            lalines = lines.Clone
-
-
-            Array.Sort(lalines)
+            Array.Sort(lines)
 
 
             For j As Integer = 0 To obertxt
-                txtResults.AppendText(lalines(j) & vbNewLine)
+                txtResults.AppendText(lines(j) & vbNewLine)
             Next j
 
 #End Region
@@ -451,9 +435,7 @@ Partial Public Class RevLine
 #End Region
 
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
-        Dim breite As Double
-        breite = TabControl2.Width
-        ChartCC.Width = breite - 20
+        ChartCC.Width = TabControl2.Width - 20
         SaveChart(ChartCC)
     End Sub
 End Class

@@ -16,7 +16,6 @@ Partial Public Class RevLine
     Dim alpha, JD, CorrectionSpekTime As Double
     Dim alpha_0, delta_0, lambda, phi, delta As Double
 
-    Dim m(2, 2) As Double
     System.GC.Collect()
     Cursor = Cursors.WaitCursor
     Try
@@ -124,7 +123,7 @@ Partial Public Class RevLine
       Dim intervalls As Integer
       Dim lognxs(), yns(,) As Double
       yns = Mat.MatrixErweitern(lnxs, yscc)
-      Dim lognxt(), ynt(,) As Double
+      Dim ynt(,) As Double
       ynt = Mat.MatrixErweitern(lnxt, ytcc)
 
       intervalls = CInt(txtPoints.Text)
@@ -212,7 +211,6 @@ Partial Public Class RevLine
         If CheckBox1.Checked = True Then
           ' xscc starts at minXIndex of the full spectrum, so the index is shifted back into xs.
           ChartLine.Series("Series3").Points.AddXY(xs(k2 + minXIndex), ysadv(k2))
-        Else
         End If
 
       Next
@@ -271,8 +269,7 @@ Partial Public Class RevLine
       Dim SpekAdresse As String = SpekDateien(h)
       Invoke(Sub()
       Try
-        Dim spTrennzeichen As Char() = New Char(0) {IO.Path.DirectorySeparatorChar}
-        SpecDy = SpekAdresse.Split(spTrennzeichen)
+        SpecDy = SpekAdresse.Split(IO.Path.DirectorySeparatorChar)
 
         Dateiname = SpecDy(SpecDy.Count - 1)                              'Name der zu öffnenden 
         'Spektrumdatei
@@ -305,7 +302,6 @@ Partial Public Class RevLine
           Sekunde = Dateiname.Substring(Position + 17, 2)
           EingabeSpekDatum.Value = CDate(Jahr & "/" & Monat & "/" & Tage)
           EingabeSpekZeit.Value = CDate(Jahr & "/" & Monat & "/" & Tage & "," & Stunde & ":" & Minute & ":" & Sekunde)
-        Else
         End If
 
         ' Spektrumname suchen in DB
@@ -321,7 +317,6 @@ Partial Public Class RevLine
           End If
         Next
       Catch
-        Exit Try
       End Try
       End Sub)
 

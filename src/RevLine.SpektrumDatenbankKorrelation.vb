@@ -38,12 +38,8 @@ Partial Public Class RevLine
                 ReduzFaktor = Truncate(RechPixel2 / MaxiZeichenPunkte)
             End If
 
-            Dim ChartSpektrumSeriesOld As Series = ChartSpektrum.Series("ChartSpektrumSeries1")
-            ChartSpektrumSeriesOld.Points.Clear()
-            ChartSpektrumSeriesOld = Nothing
-            Dim ChartSpektrumTemplateSeriesOld As Series = ChartSpektrum.Series("ChartSpektrumSeries2")
-            ChartSpektrumTemplateSeriesOld.Points.Clear()
-            ChartSpektrumTemplateSeriesOld = Nothing
+            ChartSpektrum.Series("ChartSpektrumSeries1").Points.Clear()
+            ChartSpektrum.Series("ChartSpektrumSeries2").Points.Clear()
 
             For i As Integer = 0 To MaximumPunkte
                 ChartSpektrum.Series("ChartSpektrumSeries1").Points.AddXY(xs(i * ReduzFaktor), ys(i * ReduzFaktor))
@@ -518,7 +514,7 @@ Partial Public Class RevLine
         Dim y12() As Double = New Double(MessPixel) {}
 
         For i As Integer = ToleranzPixel To ToleranzPixel + MessPixel
-            abszs(i - CInt(ToleranzPixel)) = splinetcc(i)
+            abszs(i - ToleranzPixel) = splinetcc(i)
         Next i
         Dim mittleresSpektrumcc As Double = Mat.Mittelwert(abszs)
         Dim betragSigcc As Double
