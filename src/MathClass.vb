@@ -25,13 +25,13 @@ Public Class MathClass
 
     End Function
 
-    Function Betrag(ByVal x As Double) As Double ' ### Neue Funktion
+    Function Betrag(ByVal x As Double) As Double
 
         Return Sqrt(x ^ 2)
 
     End Function
 
-    Function Frac(ByVal x As Double) As Double ' ### Neue Funktion
+    Function Frac(ByVal x As Double) As Double
 
         ' Int rounds down, so -2.3 gives 0.7.
         x = x - Int(x)
